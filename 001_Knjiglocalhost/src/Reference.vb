@@ -13,6 +13,82 @@ Imports System.Xml.Serialization
 <  _
  Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053"),  _
  Global.System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ Global.System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ Global.System.Web.Services.WebServiceBindingAttribute(Name:="NordazaService1Soap", [Namespace]:="http://tempuri.org/")>  _
+Partial Public Class NordazaService1
+    Inherits Global.System.Web.Services.Protocols.SoapHttpClientProtocol
+    
+    Private obaviSQLkomanduOperationCompleted As Global.System.Threading.SendOrPostCallback
+    
+    Private BazaPostojiOperationCompleted As Global.System.Threading.SendOrPostCallback
+    
+    Public Sub New()
+        MyBase.New
+        Me.Url = "http://localhost/NordazaService1.asmx"
+    End Sub
+    
+    Public Event obaviSQLkomanduCompleted As obaviSQLkomanduCompletedEventHandler
+    
+    Public Event BazaPostojiCompleted As BazaPostojiCompletedEventHandler
+    
+    <Global.System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/obaviSQLkomandu", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=Global.System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=Global.System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    Public Function obaviSQLkomandu(ByVal TekSqlString As String, ByVal T_CONNECTION_STRING As String) As Integer
+        Dim results() As Object = Me.Invoke("obaviSQLkomandu", New Object() {TekSqlString, T_CONNECTION_STRING})
+        Return CType(results(0),Integer)
+    End Function
+    
+    Public Overloads Sub obaviSQLkomanduAsync(ByVal TekSqlString As String, ByVal T_CONNECTION_STRING As String)
+        Me.obaviSQLkomanduAsync(TekSqlString, T_CONNECTION_STRING, Nothing)
+    End Sub
+    
+    Public Overloads Sub obaviSQLkomanduAsync(ByVal TekSqlString As String, ByVal T_CONNECTION_STRING As String, ByVal userState As Object)
+        If (Me.obaviSQLkomanduOperationCompleted Is Nothing) Then
+            Me.obaviSQLkomanduOperationCompleted = AddressOf Me.OnobaviSQLkomanduOperationCompleted
+        End If
+        Me.InvokeAsync("obaviSQLkomandu", New Object() {TekSqlString, T_CONNECTION_STRING}, Me.obaviSQLkomanduOperationCompleted, userState)
+    End Sub
+    
+    Private Sub OnobaviSQLkomanduOperationCompleted(ByVal arg As Object)
+        If (Not (Me.obaviSQLkomanduCompletedEvent) Is Nothing) Then
+            Dim invokeArgs As Global.System.Web.Services.Protocols.InvokeCompletedEventArgs = CType(arg,Global.System.Web.Services.Protocols.InvokeCompletedEventArgs)
+            RaiseEvent obaviSQLkomanduCompleted(Me, New obaviSQLkomanduCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState))
+        End If
+    End Sub
+    
+    <Global.System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/BazaPostoji", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=Global.System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=Global.System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    Public Function BazaPostoji(ByVal ImeBaze As String, ByVal T_CONNECTION_STRING As String) As Integer
+        Dim results() As Object = Me.Invoke("BazaPostoji", New Object() {ImeBaze, T_CONNECTION_STRING})
+        Return CType(results(0),Integer)
+    End Function
+    
+    Public Overloads Sub BazaPostojiAsync(ByVal ImeBaze As String, ByVal T_CONNECTION_STRING As String)
+        Me.BazaPostojiAsync(ImeBaze, T_CONNECTION_STRING, Nothing)
+    End Sub
+    
+    Public Overloads Sub BazaPostojiAsync(ByVal ImeBaze As String, ByVal T_CONNECTION_STRING As String, ByVal userState As Object)
+        If (Me.BazaPostojiOperationCompleted Is Nothing) Then
+            Me.BazaPostojiOperationCompleted = AddressOf Me.OnBazaPostojiOperationCompleted
+        End If
+        Me.InvokeAsync("BazaPostoji", New Object() {ImeBaze, T_CONNECTION_STRING}, Me.BazaPostojiOperationCompleted, userState)
+    End Sub
+    
+    Private Sub OnBazaPostojiOperationCompleted(ByVal arg As Object)
+        If (Not (Me.BazaPostojiCompletedEvent) Is Nothing) Then
+            Dim invokeArgs As Global.System.Web.Services.Protocols.InvokeCompletedEventArgs = CType(arg,Global.System.Web.Services.Protocols.InvokeCompletedEventArgs)
+            RaiseEvent BazaPostojiCompleted(Me, New BazaPostojiCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState))
+        End If
+    End Sub
+End Class
+
+<Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+Public Delegate Sub obaviSQLkomanduCompletedEventHandler(ByVal sender As Object, ByVal e As obaviSQLkomanduCompletedEventArgs)
+
+<Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+Public Delegate Sub BazaPostojiCompletedEventHandler(ByVal sender As Object, ByVal e As BazaPostojiCompletedEventArgs)
+
+<  _
+ Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053"),  _
+ Global.System.Diagnostics.DebuggerStepThroughAttribute(),  _
  Global.System.ComponentModel.DesignerCategoryAttribute("code")>  _
 Partial Public Class HelloWorldCompletedEventArgs
     Inherits Global.System.ComponentModel.AsyncCompletedEventArgs

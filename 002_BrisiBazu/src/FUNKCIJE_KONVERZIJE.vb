@@ -156,7 +156,7 @@ Partial Module Funkcije
 
             ' The proxy is built even when the local path is used. DefaultCredentials sends the
             ' Windows identity of the current user to the service.
-            Dim dataAcc As New localhost.AdaccoService1
+            Dim dataAcc As New localhost.NordazaService1
             dataAcc.Credentials = System.Net.CredentialCache.DefaultCredentials
 
             ' Any result other than 5 counts as failure. A failure only shows a message and does

@@ -6,8 +6,17 @@ Imports C1.Win.C1TrueDBGrid
 Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices
 
-Partial Module Funkcije
+Public Partial Module Funkcije
     Dim WithEvents DAcc As New DataAccess
+    ''' <summary>
+    ''' Settings that the library's caller sets: True sends the SQL through the web service
+    ''' NordazaService1, False runs it here through DataAccess. TConnStr is the connection string
+    ''' of both routes; ImaLiSQLServer builds its own from ImeServera, Authent (1 = Windows
+    ''' login), LoginID and Password.
+    ''' </summary>
+    Public PREKO_WEB_SERVISA As Boolean
+    Public TConnStr, ImeServera, LoginID, Password As String
+    Public Authent As Integer
     ''' <summary>
     ''' Doubling ] keeps the name inside one bracketed identifier, so a]b becomes [a]]b].
     ''' </summary>
