@@ -333,7 +333,7 @@ Partial Module Funkcije
 
     Public Function BazaPostoji(ByVal ImeBaze)
         'basically check to see if database exists in server
-        Dim TOVal As Boolean
+        Dim TOVal As Integer
         Dim localhostAccess As New localhost.NordazaService1
 
         If PREKO_WEB_SERVISA = True Then
