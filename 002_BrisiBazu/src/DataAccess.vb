@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>
 ''' The local route of module Funkcije: the same work as the web service NordazaService1, done
 ''' here with SqlClient. Each answer is 5 when done, 0 on a SqlException, 1 on any other error.
