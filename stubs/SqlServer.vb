@@ -53,7 +53,7 @@ Public Class SqlServer
             Dim pocetna As String = Nothing
             Try
                 Do
-                    Dim tip As Byte, reset As Boolean
+                    Dim tip As Byte, reset As Boolean = False
                     Dim m = Primi(s, tip, reset)
                     If m Is Nothing Then Exit Do
                     Dim w As New BinaryWriter(New MemoryStream, Encoding.Unicode)

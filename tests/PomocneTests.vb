@@ -9,7 +9,7 @@ Public Class PomocneTests
     End Function
 
     Private Shared Function Artikli() As DataTable
-        Dim t As New DataTable("Art")
+        Dim t = New DataSet().Tables.Add("Art")
         t.Columns.Add("Naziv")
         For Each n In {"Alfa", "Beta", "Gama"}
             t.Rows.Add(n)
@@ -50,10 +50,8 @@ Public Class PomocneTests
     <Fact>
     Public Sub ExactSearch_FindsTheRowElseMinusOne()
         Dim t = Artikli()
-        Dim ds As New DataSet
-        ds.Tables.Add(t)
-        Assert.Equal(1, NadjiPozZaBrisati(ds, t, "Naziv", "Beta"))
-        Assert.Equal(-1, NadjiPozZaBrisati(ds, t, "Naziv", "beta"))
+        Assert.Equal(1, NadjiPozZaBrisati(t.DataSet, t, "Naziv", "Beta"))
+        Assert.Equal(-1, NadjiPozZaBrisati(t.DataSet, t, "Naziv", "beta"))
         Assert.Equal(-1, NadjiPozZaBrisati(Nothing, t, "Naziv", "Beta"))
         Assert.Equal(1, NadjiPozDVZaBrisati(t.DefaultView, "Naziv", "BETA"))
         Assert.Equal(-1, NadjiPozDVZaBrisati(t.DefaultView, "Naziv", "Bet"))
@@ -62,10 +60,8 @@ Public Class PomocneTests
     <Fact>
     Public Sub PrefixSearch_FindsTheFirstRowElseMinusOne()
         Dim t = Artikli()
-        Dim ds As New DataSet
-        ds.Tables.Add(t)
-        Assert.Equal(2, NadjiPozLikeZaBrisati(ds, t, "Naziv", "Ga"))
-        Assert.Equal(-1, NadjiPozLikeZaBrisati(ds, t, "Naziv", "ga"))
+        Assert.Equal(2, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "Ga"))
+        Assert.Equal(-1, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "ga"))
         t.Rows.InsertAt(t.NewRow(), 0)
         Assert.Equal(3, NadjiPozDVLike(t.DefaultView, "Naziv", "ga"))
         Assert.Equal(-1, NadjiPozDVLike(t.DefaultView, "Naziv", "Zeta"))
