@@ -310,8 +310,8 @@ Public Class Sesija
         If rijec = "USE" Then
             Dim ime = Uzmi("wb")
             If radi Then
+                If NadjiBazu(ime) Is Nothing Then Throw New SqlGreska(911, "Database '" & ime & "' does not exist. Make sure that the name is entered correctly.")
                 Tekuca = NadjiBazu(ime)
-                If Tekuca Is Nothing Then Throw New SqlGreska(911, "Database '" & ime & "' does not exist. Make sure that the name is entered correctly.")
             End If
         ElseIf rijec = "IF" Then
             Dim ne = Ima("NOT")
