@@ -25,23 +25,25 @@ Public Module NordazaService
     Private Sub Odgovori(ByVal zahtjev As HttpListenerContext)
         Dim odgovor = zahtjev.Response
         Try
-            Dim doc As New XmlDocument
-            doc.Load(zahtjev.Request.InputStream)
-            Dim operacija As XmlElement = doc.SelectSingleNode("/*[local-name()='Envelope']/*[local-name()='Body']/*")
-            Dim arg = Function(n As String) operacija(n, Ns)?.InnerText
-            Dim rezultat As Integer
             If Not zahtjev.Request.Url.AbsolutePath.Equals("/NordazaService1.asmx", StringComparison.OrdinalIgnoreCase) Then
                 odgovor.StatusCode = 404
                 odgovor.Close()
                 Return
-            ElseIf operacija?.NamespaceURI = Ns AndAlso operacija.LocalName = "obaviSQLkomandu" Then
+            End If
+            Dim doc As New XmlDocument
+            doc.Load(zahtjev.Request.InputStream)
+            Dim operacija As XmlElement = doc.SelectSingleNode("/*[local-name()='Envelope']/*[local-name()='Body']/*")
+            Dim ime = If(operacija?.NamespaceURI = Ns, operacija.LocalName, "")
+            Dim arg = Function(n As String) operacija(n, Ns)?.InnerText
+            Dim rezultat As Integer
+            If ime = "obaviSQLkomandu" Then
                 rezultat = Izvedi(Sub()
                                         Using conn As New SqlConnection(arg("T_CONNECTION_STRING")), comm As New SqlCommand(arg("TekSqlString"), conn)
                                             conn.Open()
                                             comm.ExecuteNonQuery()
                                         End Using
                                     End Sub)
-            ElseIf operacija?.NamespaceURI = Ns AndAlso operacija.LocalName = "BazaPostoji" Then
+            ElseIf ime = "BazaPostoji" Then
                 rezultat = Izvedi(Sub()
                                         Dim csb As New SqlConnectionStringBuilder(arg("T_CONNECTION_STRING"))
                                         csb.InitialCatalog = arg("ImeBaze")
@@ -54,7 +56,6 @@ Public Module NordazaService
                 Posalji(odgovor, 500, "<soap:Fault><faultcode>soap:Client</faultcode><faultstring>Unknown operation</faultstring></soap:Fault>")
                 Return
             End If
-            Dim ime = operacija.LocalName
             Posalji(odgovor, 200, "<" & ime & "Response xmlns=""" & Ns & """><" & ime & "Result>" & rezultat & "</" & ime & "Result></" & ime & "Response>")
         Catch ex As Exception
             Console.WriteLine(ex.Message)
