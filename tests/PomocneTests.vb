@@ -50,19 +50,20 @@ Public Class PomocneTests
     <Fact>
     Public Sub ExactSearch_FindsTheRowElseMinusOne()
         Dim t = Artikli()
-        Assert.Equal(1, NadjiPozZaBrisati(t.DataSet, t, "Naziv", "Beta"))
+        t.Rows.InsertAt(t.NewRow(), 0)
+        Assert.Equal(2, NadjiPozZaBrisati(t.DataSet, t, "Naziv", "Beta"))
         Assert.Equal(-1, NadjiPozZaBrisati(t.DataSet, t, "Naziv", "beta"))
         Assert.Equal(-1, NadjiPozZaBrisati(Nothing, t, "Naziv", "Beta"))
-        Assert.Equal(1, NadjiPozDVZaBrisati(t.DefaultView, "Naziv", "BETA"))
+        Assert.Equal(2, NadjiPozDVZaBrisati(t.DefaultView, "Naziv", "BETA"))
         Assert.Equal(-1, NadjiPozDVZaBrisati(t.DefaultView, "Naziv", "Bet"))
     End Sub
 
     <Fact>
     Public Sub PrefixSearch_FindsTheFirstRowElseMinusOne()
         Dim t = Artikli()
-        Assert.Equal(2, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "Ga"))
-        Assert.Equal(-1, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "ga"))
         t.Rows.InsertAt(t.NewRow(), 0)
+        Assert.Equal(3, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "Ga"))
+        Assert.Equal(-1, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "ga"))
         Assert.Equal(3, NadjiPozDVLike(t.DefaultView, "Naziv", "ga"))
         Assert.Equal(-1, NadjiPozDVLike(t.DefaultView, "Naziv", "Zeta"))
     End Sub

@@ -145,6 +145,7 @@ Partial Module Funkcije
 			trijec = CStr(Rijec)
 
             For i = 0 To TTbl.Rows.Count - 1
+                If IsDBNull(TTbl.Rows(i).Item(TCol)) Then Continue For
                 pmAr = TTbl.Rows(i).Item(TCol)
                 ' This prefix test uses Left with the word's length, so an empty word matches the
                 ' first row. Case is not ignored here, unlike NadjiPozDVLike.

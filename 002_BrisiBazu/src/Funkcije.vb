@@ -226,7 +226,7 @@ Public Partial Module Funkcije
 
     ''' <summary>
     ''' Returns the index of the first row in TTbl whose TCol equals TRijec, or -1. After an
-    ''' exception it shows the message and returns Nothing, not -1.
+    ''' exception it shows the message and returns Nothing, not -1. DBNull cells never match.
     ''' </summary>
     Public Function NadjiPozZaBrisati(ByVal TDs, ByVal TTbl, ByVal TCol, ByVal TRijec)
         Dim Nasao As Boolean
@@ -239,6 +239,7 @@ Public Partial Module Funkcije
             Trazi = TRijec
 
             For X = 0 To TTbl.Rows.Count - 1
+                If IsDBNull(TTbl.Rows(X).Item(TCol)) Then Continue For
                 If TTbl.Rows(X).Item(TCol) = Trazi Then
                     Nasao = True
                     Exit For
@@ -270,6 +271,7 @@ Public Partial Module Funkcije
             Trazi = TRijec
 
             For X = 0 To TDv.Count - 1
+                If IsDBNull(TDv(X).Item(TField)) Then Continue For
                 ' UCase on both sides makes the match ignore letter case.
                 If UCase(TDv(X).Item(TField)) = UCase(Trazi) Then
                     Nasao = True
