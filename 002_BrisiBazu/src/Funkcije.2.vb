@@ -162,6 +162,7 @@ Partial Module Funkcije
 			End If
 		Catch c As Exception
             System.Windows.Forms.MessageBox.Show(c.Message)
+			NadjiPozLikeZaBrisati = -1
 		End Try
 	End Function
 
@@ -206,7 +207,7 @@ Partial Module Funkcije
 			
 			
 		Catch ex As Exception
-			
+			NadjiPozDVLike = -1
 		End Try
 	End Function
 	'_______________________________________________________________________________________________________________________________
@@ -288,6 +289,8 @@ Partial Module Funkcije
             Catch nt As Exception
                 MsgBox(nt.Message, MsgBoxStyle.Critical)
                 obaviSQLkomanduPrivr = 1
+            Finally
+                If Not conn Is Nothing Then conn.Close()
             End Try
             Exit While
         End While

@@ -226,7 +226,7 @@ Public Partial Module Funkcije
 
     ''' <summary>
     ''' Returns the index of the first row in TTbl whose TCol equals TRijec, or -1. After an
-    ''' exception it shows the message and returns Nothing, not -1. DBNull cells never match.
+    ''' exception it shows the message and returns -1. DBNull cells never match.
     ''' </summary>
     Public Function NadjiPozZaBrisati(ByVal TDs, ByVal TTbl, ByVal TCol, ByVal TRijec)
         Dim Nasao As Boolean
@@ -254,11 +254,12 @@ Public Partial Module Funkcije
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Return -1
         End Try
     End Function
     ''' <summary>
     ''' Returns the position within the DataView, which follows the view's sort and filter rather
-    ''' than the table's row order. Returns -1 when nothing matches, and Nothing after an exception.
+    ''' than the table's row order. Returns -1 when nothing matches, and after an exception.
     ''' </summary>
     Public Function NadjiPozDVZaBrisati(ByVal TDv, ByVal TField, ByVal TRijec)
         Dim Nasao As Boolean
@@ -287,6 +288,7 @@ Public Partial Module Funkcije
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Return -1
         End Try
     End Function
     Public Function App_path() As String
