@@ -8,9 +8,13 @@ Public Class PomocneTests
         Return f
     End Function
 
+    ''' <summary>
+    ''' Row 0 is empty (DBNull), so each search must pass over it.
+    ''' </summary>
     Private Shared Function Artikli() As DataTable
         Dim t = New DataSet().Tables.Add("Art")
         t.Columns.Add("Naziv")
+        t.Rows.Add()
         For Each n In {"Alfa", "Beta", "Gama"}
             t.Rows.Add(n)
         Next
@@ -50,7 +54,6 @@ Public Class PomocneTests
     <Fact>
     Public Sub ExactSearch_FindsTheRowElseMinusOne()
         Dim t = Artikli()
-        t.Rows.InsertAt(t.NewRow(), 0)
         Assert.Equal(2, NadjiPozZaBrisati(t.DataSet, t, "Naziv", "Beta"))
         Assert.Equal(-1, NadjiPozZaBrisati(t.DataSet, t, "Naziv", "beta"))
         Assert.Equal(-1, NadjiPozZaBrisati(Nothing, t, "Naziv", "Beta"))
@@ -61,7 +64,6 @@ Public Class PomocneTests
     <Fact>
     Public Sub PrefixSearch_FindsTheFirstRowElseMinusOne()
         Dim t = Artikli()
-        t.Rows.InsertAt(t.NewRow(), 0)
         Assert.Equal(3, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "Ga"))
         Assert.Equal(-1, NadjiPozLikeZaBrisati(t.DataSet, t, "Naziv", "ga"))
         Assert.Equal(3, NadjiPozDVLike(t.DefaultView, "Naziv", "ga"))
@@ -71,7 +73,6 @@ Public Class PomocneTests
     <Fact>
     Public Sub FindRow_MovesTheCurrencyManager()
         Dim t = Artikli()
-        t.Rows.InsertAt(t.NewRow(), 0)
         Dim bc As New BindingContext
         Dim cm = CType(bc(t), CurrencyManager)
         Assert.Equal(2, _findRow("Beta", "Naziv", cm))
