@@ -134,34 +134,34 @@ Partial Module Funkcije
 	End Function
 
 	Public Function NadjiPozLikeZaBrisati(ByVal TDs, ByVal TTbl, ByVal TCol, ByVal Rijec)
-		Dim ContinueSearch As Boolean
+		Dim Nasao As Boolean
 		
         Dim trijec As String
         Dim i As Integer
-		Dim pmAr As String
+		Dim Vrijednost As String
 		
 		Try
-			ContinueSearch = False
+			Nasao = False
 			trijec = CStr(Rijec)
 
             For i = 0 To TTbl.Rows.Count - 1
                 If IsDBNull(TTbl.Rows(i).Item(TCol)) Then Continue For
-                pmAr = TTbl.Rows(i).Item(TCol)
+                Vrijednost = TTbl.Rows(i).Item(TCol)
                 ' This prefix test uses Left with the word's length, so an empty word matches the
-                ' first row. Case is not ignored here, unlike NadjiPozDVLike.
-                If Left(pmAr, Len(trijec)) = trijec Then
-                    ContinueSearch = True
+                ' first row that has a value. Case is not ignored here, unlike NadjiPozDVLike.
+                If Left(Vrijednost, Len(trijec)) = trijec Then
+                    Nasao = True
                     Exit For
                 End If
             Next i
-			If ContinueSearch = True Then
+			If Nasao = True Then
 				' Exit For leaves i at the matching row, and that index is returned.
-				NadjiPozLikeZaBrisati = CInt(i)
+				NadjiPozLikeZaBrisati = i
 			Else
 				NadjiPozLikeZaBrisati = -1
 			End If
-		Catch c As Exception
-            System.Windows.Forms.MessageBox.Show(c.Message)
+		Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
 			NadjiPozLikeZaBrisati = -1
 		End Try
 	End Function
@@ -169,14 +169,14 @@ Partial Module Funkcije
 
 	Public Function NadjiPozDVLike(ByVal TDv, ByVal TField, ByVal Rijec)
 
-		Dim ContinueSearch As Boolean
+		Dim Nasao As Boolean
 		
 		Dim TTRijec As String
 		Dim i As Integer
-		Dim pmAR As String
+		Dim Vrijednost As String
 		
 		Try
-			ContinueSearch = False
+			Nasao = False
 			If TDv Is Nothing Then
 				NadjiPozDVLike = -1
 				Exit Function
@@ -185,22 +185,22 @@ Partial Module Funkcije
 			
             For i = 0 To TDv.Count - 1
                 If Not IsDBNull(TDv(i).Item(TField)) Then
-                    pmAr = TDv(i).Item(TField)
+                    Vrijednost = TDv(i).Item(TField)
                 Else
                     ' A DBNull value is swapped for a fixed placeholder so the prefix test has a
                     ' string to work on.
-                    pmAr = "xxyyxx"
+                    Vrijednost = "xxyyxx"
                 End If
                 ' The comparison ignores case because both sides are upper-cased. An empty word
                 ' matches row 0.
-                If UCase(Left(pmAr, Len(TTRijec))) = UCase(TTRijec) Then
-                    ContinueSearch = True
+                If UCase(Left(Vrijednost, Len(TTRijec))) = UCase(TTRijec) Then
+                    Nasao = True
                     Exit For
                 End If
             Next i
 			
-			If ContinueSearch = True Then
-				NadjiPozDVLike = CInt(i)
+			If Nasao = True Then
+				NadjiPozDVLike = i
 			Else
 				NadjiPozDVLike = -1
 			End If
@@ -230,18 +230,18 @@ Partial Module Funkcije
 		Dim pd As PropertyDescriptor
 		Dim il As IBindingList
 		Dim i As Integer
-		Dim pmAr As Object
+		Dim Vrijednost As Object
         Dim ret As Integer = -1
 		
 		
 		il = CType(TCM.List, IBindingList)
 		pd = TCM.GetItemProperties()(field)
         For i = 0 To il.Count - 1
-            pmAr = pd.GetValue(il.Item(i))
-            If Not (IsDBNull(pmAr)) Then
+            Vrijednost = pd.GetValue(il.Item(i))
+            If Not (IsDBNull(Vrijednost)) Then
                 ' DBNull values are skipped and never match. The first matching index wins, and -1
                 ' is kept when nothing matches.
-                If UCase(Left(pmAr, Len(rijec))) = UCase(rijec) Then
+                If UCase(Left(Vrijednost, Len(rijec))) = UCase(rijec) Then
                     ret = i
                     Exit For
                 End If
