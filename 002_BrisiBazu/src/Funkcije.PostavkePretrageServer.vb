@@ -12,24 +12,20 @@ Partial Module Funkcije
 		Dim XMLElem As System.Xml.XmlElement
 		Dim xmlDoc As New System.Xml.XmlDocument()
 		
-		Dim xNode As System.Xml.XmlElement
-		Dim [oN] As System.Xml.XmlNode
+		Dim oNode As System.Xml.XmlNode
 		
 		xmlDoc.Load(TPth)
 		
 		' The file is only read or changed when a Postava element exists somewhere in it.
-		[oN] = xmlDoc.SelectSingleNode("//Postava")
-		If Not [oN] Is Nothing Then
-			If TypeOf [oN] Is System.Xml.XmlElement Then
-				xNode = CType([oN], System.Xml.XmlElement)
-			End If
+		oNode = xmlDoc.SelectSingleNode("//Postava")
+		If Not oNode Is Nothing Then
 			
 			
 			' Naziv goes inside a single-quoted XPath literal, so it must not contain an
 			' apostrophe. Only the first matching Stavka is changed.
-			[oN] = xmlDoc.SelectSingleNode("//Stavka[@type='" + Naziv + "']")
-			If [oN] IsNot Nothing Then
-				XMLElem = CType([oN], System.Xml.XmlElement)
+			oNode = xmlDoc.SelectSingleNode("//Stavka[@type='" + Naziv + "']")
+			If oNode IsNot Nothing Then
+				XMLElem = CType(oNode, System.Xml.XmlElement)
 				XMLElem.InnerText = Vrijednost
 			End If
 			' The file is saved even when no matching Stavka was found.
@@ -49,14 +45,14 @@ Partial Module Funkcije
 		Dim xmlDoc As New System.Xml.XmlDocument()
 		
 		Dim xNode As System.Xml.XmlElement
-		Dim [oN] As System.Xml.XmlNode
+		Dim oNode As System.Xml.XmlNode
 		
 		xmlDoc.Load(TPth)
 		
-		[oN] = xmlDoc.SelectSingleNode("//Postava")
-		If Not [oN] Is Nothing Then
-			If TypeOf [oN] Is System.Xml.XmlElement Then
-				xNode = CType([oN], System.Xml.XmlElement)
+		oNode = xmlDoc.SelectSingleNode("//Postava")
+		If Not oNode Is Nothing Then
+			If TypeOf oNode Is System.Xml.XmlElement Then
+				xNode = CType(oNode, System.Xml.XmlElement)
 			End If
 			' No check for an existing Stavka with the same type is made. Lookups by type then see
 			' only the first one in document order.
@@ -84,19 +80,15 @@ Partial Module Funkcije
 		Dim XMLElem As System.Xml.XmlElement
 		Dim xmlDoc As New System.Xml.XmlDocument()
 		
-		Dim xNode As System.Xml.XmlElement
-		Dim [oN] As System.Xml.XmlNode
+		Dim oNode As System.Xml.XmlNode
 		
 		xmlDoc.Load(TPth)
 		
-		[oN] = xmlDoc.SelectSingleNode("//Postava")
-		If Not [oN] Is Nothing Then
-			If TypeOf [oN] Is System.Xml.XmlElement Then
-				xNode = CType([oN], System.Xml.XmlElement)
-			End If
-			[oN] = xmlDoc.SelectSingleNode("//Stavka[@type='" + Naziv + "']")
-			If [oN] IsNot Nothing Then
-				XMLElem = CType([oN], System.Xml.XmlElement)
+		oNode = xmlDoc.SelectSingleNode("//Postava")
+		If Not oNode Is Nothing Then
+			oNode = xmlDoc.SelectSingleNode("//Stavka[@type='" + Naziv + "']")
+			If oNode IsNot Nothing Then
+				XMLElem = CType(oNode, System.Xml.XmlElement)
 				MsgBox(XMLElem.InnerText)
 			End If
 			
@@ -106,22 +98,16 @@ Partial Module Funkcije
 	'___________________________________________________________________________________
 	Public Function StavkaPostoji(ByVal TPth, ByVal Naziv)
 
-		Dim XMLElem As System.Xml.XmlElement
 		Dim xmlDoc As New System.Xml.XmlDocument()
 		
-		Dim xNode As System.Xml.XmlElement
-		Dim [oN] As System.Xml.XmlNode
+		Dim oNode As System.Xml.XmlNode
 		
 		xmlDoc.Load(TPth)
 		
-		[oN] = xmlDoc.SelectSingleNode("//Postava")
-		If Not [oN] Is Nothing Then
-			If TypeOf [oN] Is System.Xml.XmlElement Then
-				xNode = CType([oN], System.Xml.XmlElement)
-			End If
-			[oN] = xmlDoc.SelectSingleNode("//Stavka[@type='" + Naziv + "']")
-			If [oN] IsNot Nothing Then
-				XMLElem = CType([oN], System.Xml.XmlElement)
+		oNode = xmlDoc.SelectSingleNode("//Postava")
+		If Not oNode Is Nothing Then
+			oNode = xmlDoc.SelectSingleNode("//Stavka[@type='" + Naziv + "']")
+			If oNode IsNot Nothing Then
 				' The result is True as soon as one matching Stavka exists, whatever its text.
 				StavkaPostoji = True
 			Else
