@@ -241,28 +241,19 @@ Partial Module Funkcije
 
 
     Public Function obaviSQLkomanduPrivr(ByVal TekSqlString As String, ByVal T_CONNECTION_STRING As String) As Integer
-        ' returns if command has been exectuted
+        ' returns if command has been executed
 
         Dim conn As SqlConnection
         Dim comm As SqlCommand
-        Dim MpVals As Boolean
-
-        Dim connStrings As String
-        Dim SqlStrings As String
         Dim Nastavi As Boolean
-
-        MpVals = False
-
-        connStrings = T_CONNECTION_STRING
-        SqlStrings = TekSqlString
 
         Nastavi = True
         ' Exit While ends the loop after one pass whether or not the command succeeded, so a
         ' failure returns 0 for a SqlException or 1 for any other error.
         While Nastavi
             Try
-                conn = New SqlConnection(connStrings)
-                comm = New SqlCommand(SqlStrings, conn)
+                conn = New SqlConnection(T_CONNECTION_STRING)
+                comm = New SqlCommand(TekSqlString, conn)
                 conn.Open()
                 comm.ExecuteNonQuery()
                 conn.Close()
@@ -272,8 +263,8 @@ Partial Module Funkcije
             Catch ex As SqlException
                 MsgBox(ex.Message, MsgBoxStyle.Critical)
                 obaviSQLkomanduPrivr = 0
-            Catch nt As Exception
-                MsgBox(nt.Message, MsgBoxStyle.Critical)
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
                 obaviSQLkomanduPrivr = 1
             Finally
                 If Not conn Is Nothing Then conn.Close()
@@ -316,8 +307,8 @@ Partial Module Funkcije
                 End If
             End If
 
-        Catch r As Exception
-            System.Windows.Forms.MessageBox.Show(r.Message)
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -398,8 +389,8 @@ Partial Module Funkcije
                 End If
             End If
 
-        Catch r As Exception
-            System.Windows.Forms.MessageBox.Show(r.Message)
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
