@@ -17,7 +17,7 @@ Partial Module Funkcije
 
             ' This must run before the table scripts, because each of them starts with USE on this
             ' database and fails if it does not exist yet.
-            Dim lin1 As String = "IF NOT EXISTS (SELECT * FROM master..sysdatabases WHERE Name = '" & imeBazeTekst & "')" & vbCrLf & _
+            Dim bazaDDL As String = "IF NOT EXISTS (SELECT * FROM master..sysdatabases WHERE Name = '" & imeBazeTekst & "')" & vbCrLf & _
                                 "BEGIN" & vbCrLf & "CREATE DATABASE " & imeBaze & vbCrLf & _
                                 "END"
             ' USE switches the batch to the list database, so the unqualified CREATE TABLE lands
@@ -156,18 +156,18 @@ Partial Module Funkcije
 
             ' The proxy is built even when the local path is used. DefaultCredentials sends the
             ' Windows identity of the current user to the service.
-            Dim dataAcc As New localhost.NordazaService1
-            dataAcc.Credentials = System.Net.CredentialCache.DefaultCredentials
+            Dim ADServis As New localhost.NordazaService1
+            ADServis.Credentials = System.Net.CredentialCache.DefaultCredentials
 
             ' Any result other than 5 counts as failure. A failure only shows a message and does
             ' not stop the method, so the next script still runs and one unreachable server can
             ' raise up to eight message boxes.
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(lin1, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(bazaDDL, TConnStr) <> 5 Then
                     MsgBox("Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
-                If DAcc.obaviSQLkomanduLok(lin1, TConnStr) <> 5 Then
+                If DAcc.obaviSQLkomanduLok(bazaDDL, TConnStr) <> 5 Then
                     MsgBox("Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             End If
@@ -175,7 +175,7 @@ Partial Module Funkcije
             ' The tables have no foreign keys between them, so their order after the database step
             ' can change freely.
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(listTABLE, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(listTABLE, TConnStr) <> 5 Then
                     MsgBox("Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
@@ -185,7 +185,7 @@ Partial Module Funkcije
             End If
 
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(jediniceTABLE, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(jediniceTABLE, TConnStr) <> 5 Then
                     MsgBox("Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
@@ -195,7 +195,7 @@ Partial Module Funkcije
             End If
 
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(odjeliTABLE, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(odjeliTABLE, TConnStr) <> 5 Then
                     MsgBox("Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
@@ -205,7 +205,7 @@ Partial Module Funkcije
             End If
 
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(listArtTABLE, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(listArtTABLE, TConnStr) <> 5 Then
                     MsgBox("Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
@@ -217,7 +217,7 @@ Partial Module Funkcije
             ' From here on, the message names the table so the failing step can be told apart. The
             ' earlier steps share one message.
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(konPlanTABLE, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(konPlanTABLE, TConnStr) <> 5 Then
                     MsgBox("KonPlan Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
@@ -227,7 +227,7 @@ Partial Module Funkcije
             End If
 
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(zaposleniTABLE, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(zaposleniTABLE, TConnStr) <> 5 Then
                     MsgBox("Zaposleni Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
@@ -237,7 +237,7 @@ Partial Module Funkcije
             End If
 
             If PREKO_WEB_SERVISA = True Then
-                If dataAcc.obaviSQLkomandu(skladistaTABLE, TConnStr) <> 5 Then
+                If ADServis.obaviSQLkomandu(skladistaTABLE, TConnStr) <> 5 Then
                     MsgBox("Skladišta Ne  mogu pronaći SQL Server ili MSDE")
                 End If
             Else
