@@ -36,16 +36,11 @@ Public Partial Module Funkcije
     Public Sub DodajBazu(ByVal TBAZA)
 
         Try
-            ' T1 closes the parenthesis opened before sysdatabases. For TBAZA = Fin, the result is
-            ' (SELECT * FROM master..sysdatabases WHERE Name = 'Fin').
-            Dim T1 = "WHERE Name = " & SqlTekst(TBAZA) & ")"
-            Dim T2 = "CREATE DATABASE " & SqlIme(TBAZA)
-
             ' IF NOT EXISTS makes repeated calls harmless, because an existing database is left as
             ' it is.
-            Dim DDL As String = "IF NOT EXISTS (SELECT * FROM master..sysdatabases " & T1 & VbCrLf & _
+            Dim DDL As String = "IF NOT EXISTS (SELECT * FROM master..sysdatabases WHERE Name = " & SqlTekst(TBAZA) & ")" & VbCrLf & _
                 "BEGIN" & VbCrLf & _
-                T2 & VbCrLf & _
+                "CREATE DATABASE " & SqlIme(TBAZA) & VbCrLf & _
                 "END"
 
             Dim ADServis As New localhost.NordazaService1
