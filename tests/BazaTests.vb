@@ -1,4 +1,4 @@
-' Module Funkcije's database jobs (B1-B8, B10), through DataAccess (False) and through the web
+' Module Funkcije's database jobs, through DataAccess (False) and through the web
 ' service NordazaService1 (True), against the SQL Server stand-in.
 Public Class BazaTests
 

@@ -1,4 +1,4 @@
-' The Knjig program's start (K1) and its client for the back-end web service (K2).
+' The Knjig program's start and its client for the back-end web service.
 Public Class KnjigTests
 
     <Fact>
@@ -18,8 +18,8 @@ Public Class KnjigTests
     <Fact>
     Public Sub NordazaService1_AnswersDirectlyAndAsynchronously()
         Dim servis As New Knjig.localhost.NordazaService1
-        Assert.Equal(5, servis.obaviSQLkomandu("CREATE DATABASE K2", StandIn.ConnStr))
-        Assert.Equal(5, servis.BazaPostoji("K2", StandIn.ConnStr))
+        Assert.Equal(5, servis.obaviSQLkomandu("CREATE DATABASE Klijent", StandIn.ConnStr))
+        Assert.Equal(5, servis.BazaPostoji("Klijent", StandIn.ConnStr))
         Assert.Equal(0, servis.BazaPostoji("Nema", StandIn.ConnStr))
 
         Dim gotovo As New CountdownEvent(2)
@@ -33,13 +33,13 @@ Public Class KnjigTests
                                                     baza = e
                                                     gotovo.Signal()
                                                 End Sub
-        servis.obaviSQLkomanduAsync("DROP DATABASE K2", StandIn.ConnStr, "stanje")
+        servis.obaviSQLkomanduAsync("DROP DATABASE Klijent", StandIn.ConnStr, "stanje")
         servis.BazaPostojiAsync("master", StandIn.ConnStr)
         Assert.True(gotovo.Wait(30000))
         Assert.Equal(5, sql.Result)
         Assert.Equal("stanje", sql.UserState)
         Assert.Equal(5, baza.Result)
-        Assert.False(Directory.Exists(Path.Combine(StandIn.Data, "K2")))
+        Assert.False(Directory.Exists(Path.Combine(StandIn.Data, "Klijent")))
     End Sub
 
     <Fact>
@@ -51,7 +51,7 @@ Public Class KnjigTests
                                                         odgovor = e
                                                         gotovo.Set()
                                                     End Sub
-        servis.obaviSQLkomanduAsync("CREATE DATABASE K2X", StandIn.ConnStr)
+        servis.obaviSQLkomanduAsync("CREATE DATABASE Nitko", StandIn.ConnStr)
         Assert.True(gotovo.Wait(30000))
         Assert.NotNull(odgovor.Error)
         Assert.Throws(Of Reflection.TargetInvocationException)(Function() odgovor.Result)

@@ -1,5 +1,5 @@
-' Module Funkcije's helpers: the XML settings file (B11), row searches (B12, B13), button
-' images (B14), App_path and Test (B15).
+' Module Funkcije's helpers: the XML settings file, row searches, button images, App_path and
+' Test.
 Public Class PomocneTests
 
     Private Shared Function Datoteka(ByVal xml As String) As String
